@@ -56,8 +56,8 @@ Public Class Utility
     Friend Sub BuildListOfUserProcesses()
         BuildProcessesCollection()
 
-        RemoveProcessesWithoutWindows(ProcessesToShowUser)
         If DisplayNonVisibleWindows = False Then
+            RemoveProcessesWithoutWindows(ProcessesToShowUser)
         End If
 
         RemoveWellKnownProcesses(ProcessesToShowUser, HiddenApps)
