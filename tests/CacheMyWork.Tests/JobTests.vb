@@ -21,6 +21,7 @@ Public Class JobTests
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath, name)
         If Not IO.File.Exists(path) Then IO.File.Copy("/bin/sleep", path)
         startedProcesses.Add(Process.Start(New ProcessStartInfo(path, "300") With {.UseShellExecute = False}))
+        ' Lets the copy exec before its command line is read.
         Threading.Thread.Sleep(200)
         Return startedProcesses.Last
     End Function
