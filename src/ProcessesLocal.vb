@@ -33,7 +33,8 @@ Module ProcessesLocal
     ''' </summary>
     Friend Function GetProcessPropertyFromWmi(ByVal process As Process, ByVal propertyName As String) As String
         For Each win32Process As ManagementObject In GetWin32Process(process)
-            If win32Process(propertyName) IsNot Nothing Then Return win32Process(propertyName).ToString
+            Dim value As Object = win32Process(propertyName)
+            If value IsNot Nothing Then Return value.ToString
         Next
         Throw New ApplicationException("WMI has no " & propertyName & " for process " & process.Id)
     End Function
