@@ -82,9 +82,7 @@ Public Class Utility
                     If Process.ProcessName = "System" Or Process.ProcessName = "Idle" Then
                         Throw New ArgumentException("This process has no command line", Process.ToString)
                     End If
-                    Dim processCommandLine As String = GetProcessPropertyFromWmi(Process, "CommandLine")
-
-                    processDetail.ProcessCommandLine = processCommandLine.TrimEnd
+                    processDetail.ProcessCommandLine = GetProcessPropertyFromWmi(Process, "CommandLine").TrimEnd
 
                 Catch ex As ArgumentException
                     Throw
