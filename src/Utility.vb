@@ -127,7 +127,7 @@ Public Class Utility
     Friend Sub ProcessSelections(ByVal selections As Collection)
         For Each currentlySelectedChildNode In selections
             Dim displayName As String = currentlySelectedChildNode
-            Dim processName As String = ProcessLookupTable(displayName.ToString)
+            Dim processName As String = ProcessLookupTable(displayName)
             Dim selectedApp As ProcessStructure = ProcessesToShowUser.Item(processName)
             My.Computer.Registry.SetValue(HKCURUNONCE, selectedApp.ProcessName, selectedApp.ProcessCommandLine)
         Next
