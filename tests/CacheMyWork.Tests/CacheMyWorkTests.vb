@@ -3,10 +3,10 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
-''' The program's jobs, through its own forms and Utility. Each test kills the processes it starts and
+''' What the program does, through its own forms and Utility. Each test kills the processes it starts and
 ''' deletes the registry values it writes.
 ''' </summary>
-Public Class JobTests
+Public Class CacheMyWorkTests
     Implements IDisposable
 
     Private Const RUNONCEKEY As String = "Software\Microsoft\Windows\CurrentVersion\RunOnce"
